@@ -3,6 +3,8 @@
 set -eo pipefail
 cd "$(dirname "$0")/.."
 dotnet build lanveRix.slnx -nologo -v q
+gcc -shared -fPIC -O2 -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11
+export LD_LIBRARY_PATH="$PWD/stubs/user32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 runner="$(dotnet msbuild tests/lanveRix.Tests/lanveRix.Tests.vbproj -nologo -getProperty:Pkgxunit_runner_console)/tools/net48/xunit.console.exe"
 out="$(mktemp)"
 set +e

@@ -123,9 +123,9 @@ Namespace Component
             Me.m_cmEncodings = New ContextMenu
             ' Replaces any existing context menu, so the menu offers only encodings.
             Me.ContextMenu = Me.m_cmEncodings
-            ' One item per distinct ANSI code-page encoding among installed cultures. Entries are
+            ' One item per distinct ANSI code-page encoding among all cultures. Entries are
             ' keyed by EncodingName, so a repeated name is skipped.
-            For Each ci As CultureInfo In CultureInfo.GetCultures(CultureTypes.InstalledWin32Cultures)
+            For Each ci As CultureInfo In CultureInfo.GetCultures(CultureTypes.AllCultures)
                 Dim enc As Encoding = System.Text.Encoding.GetEncoding(ci.TextInfo.ANSICodePage)
                 If Me.m_htEncodings.Contains(enc.EncodingName) = False Then
                     Me.m_htEncodings.Add(enc.EncodingName, enc)
@@ -242,8 +242,8 @@ Namespace Component
             ' Formatting set on the empty selection at the end applies to the text appended next.
             SelectionFont = font
             SelectionColor = color
-            ' Each line is terminated with a carriage return.
-            AppendText(line & vbCr)
+            ' Each line is terminated with a line feed, which Mono's text box also breaks on.
+            AppendText(line & vbLf)
         End Sub
 
         Private Sub OnContextMenuItemsClick(ByVal sender As Object, ByVal e As EventArgs)
