@@ -6,6 +6,9 @@ dotnet build lanveRix.slnx -nologo -v q
 gcc -shared -fPIC -O2 -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11
 export LD_LIBRARY_PATH="$PWD/stubs/user32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 runner="$(dotnet msbuild tests/lanveRix.Tests/lanveRix.Tests.vbproj -nologo -getProperty:Pkgxunit_runner_console)/tools/net48/xunit.console.exe"
+. stubs/ftp/ftpserver.sh
+ftp_start
+trap ftp_stop EXIT
 out="$(mktemp)"
 set +e
 xvfb-run -a -s "-noreset" mono "$runner" tests/lanveRix.Tests/bin/Debug/net48/lanveRix.Tests.dll -parallel none | tee "$out"

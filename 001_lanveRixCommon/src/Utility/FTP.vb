@@ -340,11 +340,13 @@ Public Class FTP
         Dim rspn As FtpWebResponse
         rspn = GetResponse("RENAME", FileName, , , NewFileName)
         CloseResponse(rspn)
+        Return True
     End Function
     Public Function Rename(ByVal NewFileName As String) As Boolean
         Dim rspn As FtpWebResponse
         rspn = GetResponse("RENAME", , , , NewFileName)
         CloseResponse(rspn)
+        Return True
     End Function
     Private Function GetPathString() As String
         Dim rspn As FtpWebResponse
