@@ -110,6 +110,7 @@ Public Class LanguageServiceTests
         Dim service As New LanguageService(Write("lang.xml", LanguageXml))
         Assert.Throws(Of LanguageService.InvalidateLanguageNameException)(Sub() service.Language = "French")
         Assert.Throws(Of LanguageService.InvalidateItemNameException)(Function() service("Nothing"))
+        Assert.Equal(DialogResult.Cancel, service.ShowMessage("Nothing", MsgBoxStyle.OkOnly, "Title"))
         Dim empty As New LanguageService(Path.Combine(Folder, "none.xml"))
         Assert.Throws(Of LanguageService.InvalidateItemNameException)(Function() empty("Hello"))
     End Sub
