@@ -108,6 +108,25 @@ Public Class MultiSelectTreeViewTests
     End Sub
 
     <Fact>
+    Public Sub ClearingResetsStylesUnderEveryRoot()
+        OnForm(New MultiSelectTreeView).ClearSelectedNodes()
+        Dim view = Tree(True)
+        Dim other = view.Nodes.Add("other").Nodes.Add("d")
+        view.ExpandAll()
+        For Each clear As Action In {Sub() view.SelectedNode = view.Nodes(0).Nodes(0), Sub() view.ClearSelectedNodes()}
+            Xdotool("keydown ctrl")
+            Try
+                view.SelectedNode = other
+            Finally
+                Xdotool("keyup ctrl")
+            End Try
+            Assert.Equal(view.SelectedBackColor, other.BackColor)
+            clear()
+            Assert.Equal(Color.Empty, other.BackColor)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SingleSelectHoldsTheLastNode()
         Dim view = Tree(False)
         Dim nodes = view.Nodes(0).Nodes

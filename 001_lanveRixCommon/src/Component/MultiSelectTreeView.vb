@@ -81,9 +81,10 @@ Namespace Component
         Private Sub FillSelectedNode(ByVal nd As TreeNode)
             Me.m_SelNodes.Clear()
             If Not (Me.m_ndPerSelect Is Nothing OrElse Me.m_ndPerSelect Is nd OrElse Not Me.m_ndPerSelect.Parent Is nd.Parent) Then
-                ' Resets styling on the first root node and its descendants only, and it needs at
-                ' least one root node.
-                Me.ClearSelectStyle(Me.Nodes(0))
+                ' Resets styling on every root node and its descendants.
+                For Each ndRoot As TreeNode In Me.Nodes
+                    Me.ClearSelectStyle(ndRoot)
+                Next
                 If nd.Index > Me.m_ndPerSelect.Index Then
                     Me.m_SelNodes.Add(Me.m_ndPerSelect)
                     ' The walk follows visible order, so expanded children of nodes in the run are
@@ -97,7 +98,7 @@ Namespace Component
                 Else
                     Me.m_SelNodes.Add(nd)
                     Dim ndTemp As TreeNode = nd.NextVisibleNode
-                    Do While Not ndTemp Is Nothing AndAlso Not Me.m_ndPerSelect Is nd
+                    Do While Not ndTemp Is Nothing AndAlso Not ndTemp Is Me.m_ndPerSelect
                         Me.m_SelNodes.Add(ndTemp)
                         ndTemp = ndTemp.NextVisibleNode
                     Loop
@@ -183,7 +184,9 @@ Namespace Component
                     If aks = AlterKeyStatus.Ctrl Then
                         Me.AppendSelectedNode(Me.SelectedNode)
                     Else
-                        Me.ClearSelectStyle(Me.Nodes(0))
+                        For Each ndRoot As TreeNode In Me.Nodes
+                            Me.ClearSelectStyle(ndRoot)
+                        Next
                         Me.m_SelNodes.Clear()
                         Me.m_SelNodes.Add(Me.SelectedNode)
                     End If
@@ -201,7 +204,9 @@ Namespace Component
         ''' 清除已选节点集合
         ''' </summary>
         Public Sub ClearSelectedNodes()
-            Me.ClearSelectStyle(Me.Nodes(0))
+            For Each ndRoot As TreeNode In Me.Nodes
+                Me.ClearSelectStyle(ndRoot)
+            Next
             Me.m_SelNodes.Clear()
         End Sub
     End Class
