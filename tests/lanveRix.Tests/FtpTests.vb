@@ -53,6 +53,9 @@ Public Class FtpTests
         Assert.Empty(ftp.Items)
         ftp.CDUP()
         Assert.Equal(2, ftp.Items.Length)
+        ' A file's own listing has no "total" line before it.
+        ftp.Uri = New Uri(ftp.Uri, "a.txt")
+        Assert.Equal({"a.txt"}, ftp.Items.Select(Function(i) i.Name))
     End Sub
 
     <Fact>
@@ -90,5 +93,7 @@ Public Class FtpTests
         Dim future As Date = Now.AddDays(2)
         Dim later As New FTP.FileSystemItem("-rw-r--r-- 1 anna staff 0 " & future.ToString("MMM d", Globalization.CultureInfo.InvariantCulture) & " 23:59 later.txt")
         Assert.Equal(Now.Year - 1, later.Date.Year)
+        Assert.Equal("my  notes.txt", New FTP.FileSystemItem("-rw-r--r-- 1 anna staff 5 Jan 10  2020 my  notes.txt").Name)
+        Assert.Equal("latest", New FTP.FileSystemItem("lrwxrwxrwx 1 anna staff 6 Jan 10  2020 latest -> run.sh").Name)
     End Sub
 End Class

@@ -148,7 +148,8 @@ Public Class FTP
 
             vs = List.Split(Space(1))
             For Each ss In vs
-                If Not String.IsNullOrEmpty(ss) Then x.Add(ss)
+                ' From the name on (the ninth key), empty keys stay, so that the name keeps its spaces.
+                If Not String.IsNullOrEmpty(ss) OrElse x.Count > 8 Then x.Add(ss)
             Next
 
             Initialize(x.ToArray)
@@ -159,7 +160,8 @@ Public Class FTP
             m_User = Keys(2)
             m_Group = Keys(3)
             m_Length = Keys(4)
-            m_Name = Keys(Keys.Length - 1)
+            m_Name = String.Join(Space(1), Keys, 8, Keys.Length - 8)
+            If Keys(0).StartsWith("l") AndAlso m_Name.Contains(" -> ") Then m_Name = m_Name.Remove(m_Name.IndexOf(" -> "))
             m_timeStamp = GetDateString(Keys)
         End Sub
         Private Sub InitializeItemKind(ByVal Key As String)
@@ -375,6 +377,9 @@ Public Class FTP
                 strLine = reader.ReadLine
                 If blnFirstLine Then
                     blnFirstLine = False
+                    ' A leading summary line ("total n") has two keys and is skipped. A file's own
+                    ' listing has none.
+                    If strLine.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries).Length > 2 Then lstReturn.Add(New FileSystemItem(strLine))
                 Else
                     lstReturn.Add(New FileSystemItem(strLine))
                 End If
