@@ -332,7 +332,9 @@ Namespace Component
             Dim rectFill As New Rectangle(rectBorder.X + 1, rectBorder.Y + 1, rectBorder.Width - 1, rectBorder.Height - 1)
 
             e.Graphics.DrawRectangle(Pens.Black, rectBorder)
-            e.Graphics.FillRectangle(New SolidBrush(ci.Color), rectFill)
+            Using brFill As New SolidBrush(ci.Color)
+                e.Graphics.FillRectangle(brFill, rectFill)
+            End Using
             ' The text starts after the swatch. For a 12-pixel swatch, that is Bounds.X + 12 + 4 +
             ' 2 = Bounds.X + 18.
             e.Graphics.DrawString(ci.ToString(), Font, Brushes.Black, e.Bounds.X + rectBorder.Width + CST_COLORRECT_MARGIN_LEFT + CST_COLORSTRING_PADDING, e.Bounds.Y + CST_COLORSTRING_PADDING)
