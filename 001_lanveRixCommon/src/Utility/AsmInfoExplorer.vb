@@ -54,6 +54,7 @@ Namespace Utility
 
         Public ReadOnly Property DisplayVersion() As String
             Get
+                If m_Version Is Nothing Then Return Nothing
                 Return m_Version.Major & "." & m_Version.Minor & "." & m_Version.Build
             End Get
         End Property
