@@ -184,10 +184,7 @@ Namespace Component
                     If aks = AlterKeyStatus.Ctrl Then
                         Me.AppendSelectedNode(Me.SelectedNode)
                     Else
-                        For Each ndRoot As TreeNode In Me.Nodes
-                            Me.ClearSelectStyle(ndRoot)
-                        Next
-                        Me.m_SelNodes.Clear()
+                        Me.ClearSelectedNodes()
                         Me.m_SelNodes.Add(Me.SelectedNode)
                     End If
                 End If
