@@ -86,6 +86,16 @@ Public Class MultiSelectTreeViewTests
         Return view
     End Function
 
+    ''' <summary>Runs act while Ctrl is held down.</summary>
+    Private Shared Sub WithCtrl(act As Action)
+        Xdotool("keydown ctrl")
+        Try
+            act()
+        Finally
+            Xdotool("keyup ctrl")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CtrlAddsAndRemovesNodes()
         Dim view = Tree(True)
@@ -93,16 +103,13 @@ Public Class MultiSelectTreeViewTests
         view.SelectedNode = nodes(0)
         view.SelectedNode = nodes(1)
         Assert.Equal({nodes(1)}, view.SelectedNodes)
-        Xdotool("keydown ctrl")
-        Try
-            view.SelectedNode = nodes(2)
-            view.SelectedNode = nodes(0)
-            Assert.Equal({nodes(1), nodes(2), nodes(0)}, view.SelectedNodes)
-            view.SelectedNode = nodes(2)
-            Assert.Equal({nodes(1), nodes(0)}, view.SelectedNodes)
-        Finally
-            Xdotool("keyup ctrl")
-        End Try
+        WithCtrl(Sub()
+                     view.SelectedNode = nodes(2)
+                     view.SelectedNode = nodes(0)
+                     Assert.Equal({nodes(1), nodes(2), nodes(0)}, view.SelectedNodes)
+                     view.SelectedNode = nodes(2)
+                     Assert.Equal({nodes(1), nodes(0)}, view.SelectedNodes)
+                 End Sub)
         view.ClearSelectedNodes()
         Assert.Empty(view.SelectedNodes)
     End Sub
@@ -114,12 +121,7 @@ Public Class MultiSelectTreeViewTests
         Dim other = view.Nodes.Add("other").Nodes.Add("d")
         view.ExpandAll()
         For Each clear As Action In {Sub() view.SelectedNode = view.Nodes(0).Nodes(0), Sub() view.ClearSelectedNodes()}
-            Xdotool("keydown ctrl")
-            Try
-                view.SelectedNode = other
-            Finally
-                Xdotool("keyup ctrl")
-            End Try
+            WithCtrl(Sub() view.SelectedNode = other)
             Assert.Equal(view.SelectedBackColor, other.BackColor)
             clear()
             Assert.Equal(Color.Empty, other.BackColor)
@@ -130,13 +132,10 @@ Public Class MultiSelectTreeViewTests
     Public Sub SingleSelectHoldsTheLastNode()
         Dim view = Tree(False)
         Dim nodes = view.Nodes(0).Nodes
-        Xdotool("keydown ctrl")
-        Try
-            view.SelectedNode = nodes(0)
-            view.SelectedNode = nodes(1)
-        Finally
-            Xdotool("keyup ctrl")
-        End Try
+        WithCtrl(Sub()
+                     view.SelectedNode = nodes(0)
+                     view.SelectedNode = nodes(1)
+                 End Sub)
         Assert.Equal({nodes(1)}, view.SelectedNodes)
     End Sub
 End Class
