@@ -49,9 +49,9 @@ Public Class Serializer
         If File.Exists(FileName) AndAlso Not Overwrite Then Throw New FileExistException(FileName)
 
         If Target.GetType.IsSerializable Then
-            Dim fs As IFormatter = New BinaryFormatter
-            Using fm As New FileStream(FileName, FileMode.Create, FileAccess.Write, FileShare.None)
-                fs.Serialize(fm, Target)
+            Dim fmt As IFormatter = New BinaryFormatter
+            Using fs As New FileStream(FileName, FileMode.Create, FileAccess.Write, FileShare.None)
+                fmt.Serialize(fs, Target)
             End Using
         Else
             Throw New CannotSerializeException(Target)
@@ -61,9 +61,9 @@ Public Class Serializer
         Dim objReturn As Object = Nothing
 
         If File.Exists(FileName) Then
-            Dim fs As IFormatter = New BinaryFormatter
-            Using fm As New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
-                objReturn = fs.Deserialize(fm)
+            Dim fmt As IFormatter = New BinaryFormatter
+            Using fs As New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+                objReturn = fmt.Deserialize(fs)
             End Using
         Else
             Throw New FileNotFoundException(FileName & " is not found.", FileName)
