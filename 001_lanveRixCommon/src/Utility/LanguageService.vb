@@ -28,16 +28,16 @@ Public Class LanguageService
         End Get
         Set(ByVal value As String)
             Dim de As DictionaryEntry
-            Dim int As Boolean = False
+            Dim blnFound As Boolean = False
 
             For Each de In m_Languages
                 If de.Key = value Then
-                    int = True
+                    blnFound = True
                     Exit For
                 End If
             Next
 
-            If int Then
+            If blnFound Then
                 m_Language = de
             Else
                 Throw New InvalidateLanguageNameException(value)
@@ -91,11 +91,11 @@ Public Class LanguageService
         Dim nxl As XmlNode
         Dim nxlsp As XmlNodeList
 
-        Dim Menu As String = String.Empty
+        Dim strLang As String = String.Empty
 
         'Setting
         nxl = docLan.SelectSingleNode("//Languages/Settings")
-        If nxl IsNot Nothing Then Menu = LoadSetting(nxl)
+        If nxl IsNot Nothing Then strLang = LoadSetting(nxl)
 
         'Languages
         nxlsp = docLan.SelectNodes("//Languages/Language")
@@ -105,7 +105,7 @@ Public Class LanguageService
             m_miLangs.Add(New LanguageMenuItem(de.Key))
         Next
 
-        If Menu IsNot Nothing AndAlso Menu.Length > 0 Then Language = Menu
+        If strLang IsNot Nothing AndAlso strLang.Length > 0 Then Language = strLang
     End Sub
     Private Function LoadSetting(ByVal xnSetting As XmlNode) As String
         Dim node As XmlNode
