@@ -144,15 +144,15 @@ Public Class FTP
         Public Sub New(ByVal List As String)
             Dim vs() As String
             Dim ss As String
-            Dim x As New Collections.Generic.List(Of String)
+            Dim lstKeys As New Collections.Generic.List(Of String)
 
             vs = List.Split(Space(1))
             For Each ss In vs
                 ' From the name on (the ninth key), empty keys stay, so that the name keeps its spaces.
-                If Not String.IsNullOrEmpty(ss) OrElse x.Count > 8 Then x.Add(ss)
+                If Not String.IsNullOrEmpty(ss) OrElse lstKeys.Count > 8 Then lstKeys.Add(ss)
             Next
 
-            Initialize(x.ToArray)
+            Initialize(lstKeys.ToArray)
         End Sub
 
         Private Sub Initialize(ByVal Keys() As String)
@@ -173,14 +173,12 @@ Public Class FTP
             sAllAcc = Key.Substring(7, 3)
             m_Attributes = sKind & sUsrAcc & sGrpAcc & sAllAcc
             m_Kind = IIf(String.Compare(sKind, "d", True) = 0, FileSystemItemKind.Directory, FileSystemItemKind.File)
-            Key = Key.Substring(1)
             m_accUsr = GetAccess(sUsrAcc)
             m_accGrp = GetAccess(sGrpAcc)
             m_accAll = GetAccess(sAllAcc)
         End Sub
         Private Function GetDateString(ByVal Keys() As String) As String
             Dim sReturn As String
-            Dim intYear As Integer = Now.Year
 
             sReturn = Keys(5) & Space(1) & Keys(6) & Space(1)
             If Keys(7).IndexOf(":") >= 0 Then
@@ -405,7 +403,7 @@ Public Class FTP
 
         reqs.KeepAlive = False
         reqs.UseBinary = UseBinary
-        reqs.Timeout = IIf(m_Timeout > 0, m_Timeout * 1000, -1)
+        reqs.Timeout = IIf(m_Timeout > 0, m_Timeout * 1000, Threading.Timeout.Infinite)
         reqs.Method = Method
         reqs.UsePassive = True
         If Not String.IsNullOrEmpty(RenameTo) Then reqs.RenameTo = RenameTo
@@ -422,8 +420,8 @@ Public Class FTP
         End If
         GetResponse = DirectCast(reqs.GetResponse, FtpWebResponse)
     End Function
-    Private Sub CloseResponse(ByVal listResponse As FtpWebResponse)
-        listResponse.Close()
+    Private Sub CloseResponse(ByVal rspn As FtpWebResponse)
+        rspn.Close()
     End Sub
 End Class
 End Namespace
