@@ -105,7 +105,7 @@ Namespace Utility
             End If
         End Sub
 
-        Private Function Rnd() As String
+        Private Function TimeStamp() As String
             Return Now().Year & Now().Month & Now.Date & Now.Hour & Now.Minute & Now.Second & Now.Minute
         End Function
 
@@ -127,7 +127,7 @@ Namespace Utility
             Try
                 ' The name is the default prefix plus parts of the current time.
                 If DomainName.Trim() = "" Then
-                    DomainName = DNAME_DEFAULT & Rnd()
+                    DomainName = DNAME_DEFAULT & TimeStamp()
                 End If
                 ' Must be registered before CreateInstanceFrom and Unwrap, which need
                 ' AssemblyLoader's assembly to resolve.
@@ -135,9 +135,7 @@ Namespace Utility
                 m_ap = AppDomain.CreateDomain(DomainName)
                 Dim obj As System.Runtime.Remoting.ObjectHandle
                 obj = m_ap.CreateInstanceFrom(Reflection.Assembly.GetExecutingAssembly.Location, GetType(AssemblyLoader).FullName)
-                Dim inst As Object
-                inst = obj.Unwrap
-                loader = CType(inst, AssemblyLoader)
+                loader = CType(obj.Unwrap, AssemblyLoader)
 
             Catch exp As Exception
                 ' Callers get Nothing on any failure. m_ap may already hold a created domain,
