@@ -257,15 +257,13 @@ Namespace Component
 		Private Sub SetColorItemsAll()
 			Dim objValue As Object
 			Dim property_info As System.Reflection.PropertyInfo
-			Dim type As Type = GetType(System.Drawing.Color)
 			Me.Items.Clear()
             AddDefaultColorItem()
 
-			Dim arr As System.Reflection.PropertyInfo() = type.GetProperties(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static)
+			Dim arr As System.Reflection.PropertyInfo() = GetType(System.Drawing.Color).GetProperties(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static)
 
             For Each property_info In arr
-                ' For a static property the target argument is ignored.
-                objValue = property_info.GetValue(property_info, Nothing)
+                objValue = property_info.GetValue(Nothing, Nothing)
                 ' Keeps only static properties that return a Color.
                 If TypeOf objValue Is Color Then
                     Me.Items.Add(New ColorItem(CType(objValue, Color), ColorItem.ColorItemKind.Normal))
