@@ -248,9 +248,9 @@ Namespace Component
 
         Private Sub OnContextMenuItemsClick(ByVal sender As Object, ByVal e As EventArgs)
             If TypeOf sender Is MenuItem Then
-                Dim menutItemClick As MenuItem = CType(sender, MenuItem)
-                If Me.m_htEncodings.Contains(menutItemClick.Text) Then
-                    Dim enc As Encoding = CType(Me.m_htEncodings(menutItemClick.Text), Encoding)
+                Dim miClicked As MenuItem = CType(sender, MenuItem)
+                If Me.m_htEncodings.Contains(miClicked.Text) Then
+                    Dim enc As Encoding = CType(Me.m_htEncodings(miClicked.Text), Encoding)
                     ' Reloads the current file with the chosen encoding, replacing all shown
                     ' lines.
                     Me.Load(Me.m_FileName, enc)
